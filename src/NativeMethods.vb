@@ -100,6 +100,6 @@ Class NativeMethods
     'Return wordsizes and hyphenatedword for a string
     <DllImport("liblouis.dll", CharSet:=CharSet.Unicode, BestFitMapping:=False, ThrowOnUnmappableChar:=True)>
     Public Shared Function lou_hyphenate _
-            (<MarshalAs(UnmanagedType.LPStr)> ByVal tableList As String, <MarshalAs(UnmanagedType.LPWStr)> ByVal inbuf As String, ByVal inlen As Integer, <Out()> <MarshalAs(UnmanagedType.LPWStr)> ByVal hyphens As StringBuilder, ByVal mode As Integer) As Integer
+            (<MarshalAs(UnmanagedType.LPStr)> ByVal tableList As String, <MarshalAs(UnmanagedType.LPWStr)> ByVal inbuf As String, ByVal inlen As Integer, <Out()> <MarshalAs(UnmanagedType.LPStr)> ByVal hyphens As StringBuilder, ByVal mode As Integer) As Integer
     End Function
 End Class
