@@ -21,7 +21,7 @@ static int debianMode(int mode) {
 
 static wide32 *widen(const wide16 *text, int length) {
 	wide32 *wide = calloc(length + 1, sizeof(wide32));
-	for (int i = 0; text && i < length; i++) wide[i] = text[i];
+	for (int i = 0; i < length; i++) wide[i] = text[i];
 	return wide;
 }
 
@@ -33,7 +33,7 @@ int lou_translateString(const char *tableList, const wide16 *inbuf, int *inlen, 
 		int *outlen, unsigned short *typeform, char *spacing, int mode) {
 	int (*translate)(const char *, const wide32 *, int *, wide32 *, int *, unsigned short *,
 			char *, int) = louis("lou_translateString");
-	wide32 *in = widen(inbuf, *inlen), *out = widen(NULL, *outlen);
+	wide32 *in = widen(inbuf, *inlen), *out = calloc(*outlen + 1, sizeof(wide32));
 	int result = translate ? translate(tableList, in, inlen, out, outlen, typeform, spacing,
 			debianMode(mode)) : 0;
 	if (result) narrow(out, outbuf, *outlen);
@@ -45,7 +45,7 @@ int lou_translateString(const char *tableList, const wide16 *inbuf, int *inlen, 
 static int convert(const char *function, const char *tableList, const wide16 *inbuf,
 		wide16 *outbuf, int length, int mode) {
 	int (*call)(const char *, const wide32 *, wide32 *, int, int) = louis(function);
-	wide32 *in = widen(inbuf, length), *out = widen(NULL, length);
+	wide32 *in = widen(inbuf, length), *out = calloc(length + 1, sizeof(wide32));
 	int result = call ? call(tableList, in, out, length, debianMode(mode)) : 0;
 	if (result) narrow(out, outbuf, length);
 	free(in);
